@@ -1670,7 +1670,7 @@ END_DRV:
         Dim strErr As String = ""
         Dim strTarget As String = "mstsc"
         Dim strTitle As String = Me.txtIpAddress.Text
-        Dim strExt As String = "C:\Windows\System32\mstsc.exe"
+        Dim strExt As String = System.IO.Path.Combine(System.Environment.SystemDirectory, "mstsc.exe")
         Dim strArg As String = ""
 
         Try
