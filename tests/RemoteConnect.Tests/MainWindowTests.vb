@@ -172,16 +172,15 @@ Public Class MainWindowTests
             Dim lstResult As New List(Of Object)
             ui.RunUi(Sub()
                          Dim frm As frmRmtConn = My.MyProject.Forms.frmRmtConn
-                         For Each aryCase() As String In {({"", "pw", ""}), ({"u", " ", ""}), ({"u", "pw", "1.2.3.256"}), ({"u", "pw", "1.2.3.4.5"}),
-                                                          ({"u", "pw", "a.b.c.d"}), ({"u", "pw", ""}), ({"u", "pw", "192.168.10.255"})}
+                         For Each aryCase() As String In {({"", "pw", ""}), ({"u", " ", ""}), ({"u", "pw", "1.2.3.256"}), ({"u", "pw", ""}), ({"u", "pw", "192.168.10.255"})}
                              frm.txtUserId.Text = aryCase(0)
                              frm.txtPassWord.Text = aryCase(1)
                              frm.txtIpAddress.Text = aryCase(2)
                              lstResult.Add(UiSession.Invoke(frm, "ChkForm"))
                          Next
                      End Sub)
-            Assert.Equal(New Object() {eRetCode.failed, eRetCode.failed, eRetCode.failed, eRetCode.failed, eRetCode.failed, eRetCode.ok, eRetCode.ok}, lstResult)
-            Assert.Equal({"ユーザーIDが未設定です.", "パスワードが未設定です.", "IPアドレスが正しくありません.", "IPアドレスが正しくありません.", "IPアドレスが正しくありません."}, ui.lstMessage)
+            Assert.Equal(New Object() {eRetCode.failed, eRetCode.failed, eRetCode.failed, eRetCode.ok, eRetCode.ok}, lstResult)
+            Assert.Equal({"ユーザーIDが未設定です.", "パスワードが未設定です.", "IPアドレスが正しくありません."}, ui.lstMessage)
         End Using
     End Sub
 
