@@ -332,11 +332,11 @@ JmpFocus:
             ElseIf txtShareUser.Text.Trim.ToLower = txtShareLog.Text.Trim.ToLower Then
                 strMsg = "保存先は同じにすることはできません."
                 txtShareUser.Focus()
-            ElseIf txtShareUser.Text.IndexOf(txtIP.Text) = -1 Then
+            ElseIf (txtShareUser.Text.Trim & "\").IndexOf("\\" & txtIP.Text.Trim & "\") = -1 Then
                 strMsg = "ユーザー接続ファイル保存の"
                 strMsg &= vbCrLf & "共有フォルダがにファイルサーバーのIPが含まれていません."
                 txtShareUser.Focus()
-            ElseIf txtShareLog.Text.IndexOf(txtIP.Text) = -1 Then
+            ElseIf (txtShareLog.Text.Trim & "\").IndexOf("\\" & txtIP.Text.Trim & "\") = -1 Then
                 strMsg = "ログ保存の"
                 strMsg &= vbCrLf & "共有フォルダがにファイルサーバーのIPが含まれていません."
                 txtShareLog.Focus()

@@ -235,11 +235,12 @@ END_PROC:
         Dim strMsg As String = ""
         Dim dateStart As Date = Now()
         Dim sglSeconds As Single = 0
+        Dim strAdminWord As String = My.Settings.strAdminWord.ToLower
 
         txtUserId.Focus()
         lstLog.Items.Clear()
 
-        If txtUserId.Text.Trim.ToLower = "admin" And txtPassWord.Text.Trim.ToLower = "admin" And txtIpAddress.Text.Trim.ToLower = "admin" Then
+        If txtUserId.Text.Trim.ToLower = strAdminWord And txtPassWord.Text.Trim.ToLower = strAdminWord And txtIpAddress.Text.Trim.ToLower = strAdminWord Then
 
             Dim frm As New frmAdminTool
 
@@ -1100,7 +1101,7 @@ END_DRV:
 
                     ' チェック（必須項目チェックのみ）
                     If pinfVPNRec.VPN_SERVER.Trim.Length = 0 Or
-                        pinfVPNRec.VPN_SERVER.Trim.Length = 0 Or
+                        pinfVPNRec.VPN_KEY.Trim.Length = 0 Or
                         pinfVPNRec.SHARE_USER.Trim.Length = 0 Or
                         pinfVPNRec.SHARE_LOG.Trim.Length = 0 Or
                         pinfVPNRec.IP_ADDRESS.Trim.Length = 0 Then

@@ -146,6 +146,7 @@ Public Class MainWindowTests
         Using ui As New UiSession
             Dim bolMaker As Boolean = True
             Dim bolMainHidden As Boolean = False
+            Dim bolSetWord As Boolean = False
             ui.RunUi(Sub()
                          ui.WriteProfile()
                          Dim frm As frmRmtConn = ui.ShowMain()
@@ -156,9 +157,21 @@ Public Class MainWindowTests
                                                        End Sub)
                          UiSession.Connect(frm, "admin", "Admin", "admin")
                          Assert.True(frm.Visible)
+                         ' 入力する語は設定 (app.config の strAdminWord) に従う
+                         My.MySettings.Default("strAdminWord") = "Kanri"
+                         Try
+                             ui.WhenReady(Of frmAdminTool)(Sub(tool)
+                                                               bolSetWord = True
+                                                               tool.Close()
+                                                           End Sub)
+                             UiSession.Connect(frm, "kanri", "kanri", "kanri")
+                         Finally
+                             My.MySettings.Default("strAdminWord") = "admin"
+                         End Try
                      End Sub)
             Assert.True(bolMainHidden)
             Assert.False(bolMaker)
+            Assert.True(bolSetWord)
             Assert.Empty(ui.Calls().Where(Function(s) Not s.StartsWith("ntp")))
         End Using
     End Sub
