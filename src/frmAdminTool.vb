@@ -123,7 +123,7 @@ Public Class frmAdminTool
 
     End Sub
 #Region "ボタン イベント"
-    Private Sub frmRmtConn_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub frmAdminTool_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.Enter Then
             Dim bolForward As Boolean = (e.Modifiers <> Keys.Shift)
             SelectNextControl(Me.ActiveControl, bolForward, True, True, True)
@@ -274,7 +274,7 @@ JmpFocus:
         End If
     End Sub
     Private Sub Text_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txtServer.KeyPress, txtKey.KeyPress, txtIP.KeyPress, txtDomain.KeyPress, txtShareUser.KeyPress, txtShareLog.KeyPress
-        If e.KeyChar = vbCr OrElse e.KeyChar = ChrW(27) Then
+        If e.KeyChar = vbCr OrElse e.KeyChar = ChrW(Keys.Escape) Then
             e.Handled = True
         End If
     End Sub
