@@ -198,9 +198,9 @@ END_PROC:
     Private Sub frmRmtConn_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter Then
             ' Shiftキーが押されているか調べる
-            Dim bolshift As Boolean = (e.Modifiers <> Keys.Shift)
+            Dim bolForward As Boolean = (e.Modifiers <> Keys.Shift)
             ' 次のコントロールにフォーカスを移動する
-            Me.SelectNextControl(Me.ActiveControl, bolshift, True, True, True)
+            Me.SelectNextControl(Me.ActiveControl, bolForward, True, True, True)
             ' イベントをキャンセルする
             e.Handled = True
         End If
@@ -478,12 +478,12 @@ LABEL_001:
     Private Sub Text_GotFocus(ByVal sender As Object, ByVal e As EventArgs) _
         Handles txtUserId.GotFocus, txtPassWord.GotFocus, txtIpAddress.GotFocus
 
-        Dim mTxtB As TextBox
+        Dim txt As TextBox
 
-        mTxtB = Me.ActiveControl
-        mTxtB.ImeMode = Windows.Forms.ImeMode.Off
-        If mTxtB.Text.Length = 0 Then Exit Sub
-        mTxtB.SelectAll()
+        txt = Me.ActiveControl
+        txt.ImeMode = Windows.Forms.ImeMode.Off
+        If txt.Text.Length = 0 Then Exit Sub
+        txt.SelectAll()
 
     End Sub
 
