@@ -646,7 +646,7 @@ END_PROC:
             checkPath = rec(intCnt).Name.ToLower
 
             If checkPath = currPath Then
-                If rec(intCnt).TypeNum = 2 Then
+                If rec(intCnt).TypeNum = System.IO.DriveType.Removable Then
                     ChkUSB = eRetCode.ok
                     Exit For
                 End If
@@ -1283,7 +1283,7 @@ END_DRV:
 
         Try
 
-            strPsCmdLine = "Add-VpnConnection -Name zVPNCon"
+            strPsCmdLine = "Add-VpnConnection -Name " & mVPN_NAME
             strPsCmdLine = strPsCmdLine & " -ServerAddress " & PsQuote(pinfVPNRec.VPN_SERVER)
             strPsCmdLine = strPsCmdLine & " -AllUserConnection "
             strPsCmdLine = strPsCmdLine & " -Remember -TunnelType L2TP "
@@ -1336,7 +1336,7 @@ END_DRV:
         Try
 
 
-            strPsCmdLine = "Remove-VpnConnection -Name zVPNCon"
+            strPsCmdLine = "Remove-VpnConnection -Name " & mVPN_NAME
             strPsCmdLine = strPsCmdLine & " -AllUserConnection "
             strPsCmdLine = strPsCmdLine & " -Force -PassThru "
 
