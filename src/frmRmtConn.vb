@@ -788,9 +788,9 @@ END_PROC:
         AddLog("コンピュータ名 : " & pGetComputerName(), False, True)
         AddLog("ユーザー名     : " & pGetUserName(), False, True)
         AddLog("", False, True)
-        AddLog("OS FullName    : " & My.Computer.Info.OSFullName.ToString(), False, True)
-        AddLog("OS Platform    : " & My.Computer.Info.OSPlatform.ToString(), False, True)
-        AddLog("OS Version     : " & My.Computer.Info.OSVersion.ToString(), False, True)
+        AddLog("OS FullName    : " & My.Computer.Info.OSFullName, False, True)
+        AddLog("OS Platform    : " & My.Computer.Info.OSPlatform, False, True)
+        AddLog("OS Version     : " & My.Computer.Info.OSVersion, False, True)
         AddLog("", False, True)
 
         ' メモリー(空き)
@@ -903,7 +903,7 @@ END_DRV:
 
         Catch ex As Exception
 
-            AddLog("GetConnectPrevYMD Error :" & ex.Message.ToString, False, True)
+            AddLog("GetConnectPrevYMD Error :" & ex.Message, False, True)
             Return strRtn
         End Try
 
