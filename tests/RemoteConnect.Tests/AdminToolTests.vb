@@ -34,7 +34,7 @@ Public Class AdminToolTests
     End Sub
 
     <Fact>
-    Public Sub Job08_WithoutReleaseFileTheToolRefusesAndWritesTheApplication()
+    Public Sub WithoutReleaseFileTheToolRefusesAndWritesTheApplication()
         Using ui As New UiSession
             Dim bolOpen As Boolean = True
             ui.RunUi(Sub()
@@ -52,7 +52,7 @@ Public Class AdminToolTests
     End Sub
 
     <Fact>
-    Public Sub Job09_ApplicationFormNamesThisComputerAndAdapter()
+    Public Sub ApplicationFormNamesThisComputerAndAdapter()
         Using ui As New UiSession
             Dim strApply As String = Path.Combine(ui.strDesktop, APPLY)
             ui.RunAdminTool(False, Sub(tool)
@@ -68,7 +68,7 @@ Public Class AdminToolTests
     End Sub
 
     <Fact>
-    Public Sub Job10_ProfileIsWrittenShownAgainAndReadByTheMainWindow()
+    Public Sub ProfileIsWrittenShownAgainAndReadByTheMainWindow()
         Using ui As New UiSession
             Dim aryShown() As String = Nothing
             Dim aryRead() As String = Nothing
@@ -93,7 +93,7 @@ Public Class AdminToolTests
     End Sub
 
     <Fact>
-    Public Sub Job11_DroppedFolderFillsShareFieldAndFileIsRefused()
+    Public Sub DroppedFolderFillsShareFieldAndFileIsRefused()
         Using ui As New UiSession
             Dim strFile As String = Path.Combine(ui.strRoot, "note.txt")
             Dim aryText() As String = Nothing
@@ -111,7 +111,7 @@ Public Class AdminToolTests
     End Sub
 
     <Fact>
-    Public Sub Job12_MakersPanelWritesReleaseFileWithDatedCopyAndOpensFolder()
+    Public Sub MakersPanelWritesReleaseFileWithDatedCopyAndOpensFolder()
         Using ui As New UiSession
             ui.RunAdminTool(True, Sub(tool)
                                       WriteApplication(ui, "OTHER-PC")
@@ -130,7 +130,7 @@ Public Class AdminToolTests
     End Sub
 
     <Fact>
-    Public Sub Job13_CloseButtonClosesTheTool()
+    Public Sub CloseButtonClosesTheTool()
         Using ui As New UiSession
             Dim bolReturned As Boolean = False
             ui.RunUi(Sub()
@@ -148,7 +148,7 @@ Public Class AdminToolTests
     ' 機能   ： 規則: プロファイルの入力チェック (ChkForm)
     '-----------------------------------------------------------------------------------------
     <Fact>
-    Public Sub Rule_ProfileEntryChecks()
+    Public Sub ProfileEntryChecks()
         Using ui As New UiSession
             Dim aryValid() As String = {"vpn.office.test", "psk", "OFFICE", "10.0.0.1", "\\10.0.0.1\s\users", "\\10.0.0.1\s\log"}
             Dim aryCase()() As Object = {
@@ -178,7 +178,7 @@ Public Class AdminToolTests
     '            （形式の誤り、別のコンピュータ用、期限切れ、NTP の応答なし、別のネットワークアダプタ）
     '-----------------------------------------------------------------------------------------
     <Fact>
-    Public Sub Rule_ReleaseCheckRefusals()
+    Public Sub ReleaseCheckRefusals()
         Using ui As New UiSession
             Dim lstRefusal As New List(Of String)
             Dim lstYMD As New List(Of String)

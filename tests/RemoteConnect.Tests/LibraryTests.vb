@@ -4,7 +4,7 @@
 Public Class LibraryTests
 
     <Fact>
-    Public Sub Job14_UrlDecodeAndSleepInSlices()
+    Public Sub UrlDecodeAndSleepInSlices()
         Assert.Equal("あ b%zz", basCommNet4.pURLDecode("%E3%81%82+b%zz"))
         Dim sw As Stopwatch = Stopwatch.StartNew()
         basCommNet4.pSleepDoEvents(25)

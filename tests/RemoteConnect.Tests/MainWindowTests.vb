@@ -11,7 +11,7 @@ Public Class MainWindowTests
     End Function
 
     <Fact>
-    Public Sub Job01_StartRestoresSavedEntriesAndWarnsWithoutProfile()
+    Public Sub StartRestoresSavedEntriesAndWarnsWithoutProfile()
         Using ui As New UiSession
             Directory.CreateDirectory(Path.GetDirectoryName(Settings()))
             File.WriteAllLines(Settings(), {"USERID:tanaka", "PASSWORD:" & basComm.pBase64Encord("pw", "UTF-8"),
@@ -29,7 +29,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact, Trait("Start", "usb")>
-    Public Sub Job01_StartOffUsbIsRefused()
+    Public Sub StartOffUsbIsRefused()
         Using ui As New UiSession
             ui.RunUi(Sub()
                          Dim frm As frmRmtConn = ui.ShowMain()
@@ -41,7 +41,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job02_ConnectWithMalformedIpStartsNothing()
+    Public Sub ConnectWithMalformedIpStartsNothing()
         Using ui As New UiSession
             ui.RunUi(Sub()
                          ui.WriteProfile()
@@ -53,7 +53,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job03_ConnectRunsTheRemoteSessionThroughTheVpn()
+    Public Sub ConnectRunsTheRemoteSessionThroughTheVpn()
         Using ui As New UiSession
             Dim strPrevTime As String = ""
             ui.RunUi(Sub()
@@ -85,7 +85,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job04_LockMakesUserAndPasswordReadOnly()
+    Public Sub LockMakesUserAndPasswordReadOnly()
         Using ui As New UiSession
             ui.RunUi(Sub()
                          ui.WriteProfile()
@@ -100,7 +100,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job05_EnterMovesFocusAndIsSwallowedInTextBoxes()
+    Public Sub EnterMovesFocusAndIsSwallowedInTextBoxes()
         Using ui As New UiSession
             ui.RunUi(Sub()
                          ui.WriteProfile()
@@ -123,7 +123,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job06_CloseAfterSessionTearsDownTheVpn()
+    Public Sub CloseAfterSessionTearsDownTheVpn()
         Using ui As New UiSession
             Dim bolClosed As Boolean = False
             ui.RunUi(Sub()
@@ -142,7 +142,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job07_AdminEntriesOpenTheAdminTool()
+    Public Sub AdminEntriesOpenTheAdminTool()
         Using ui As New UiSession
             Dim bolMaker As Boolean = True
             Dim bolMainHidden As Boolean = False
@@ -180,7 +180,7 @@ Public Class MainWindowTests
     ' 機能   ： 規則: 入力チェック (ChkForm)
     '-----------------------------------------------------------------------------------------
     <Fact>
-    Public Sub Rule_EntryChecks()
+    Public Sub EntryChecks()
         Using ui As New UiSession
             Dim lstResult As New List(Of Object)
             ui.RunUi(Sub()
@@ -201,7 +201,7 @@ Public Class MainWindowTests
     ' 機能   ： 規則: プロファイルの保存と読込み（項目の対応・必須項目・ファイルなし）
     '-----------------------------------------------------------------------------------------
     <Fact>
-    Public Sub Rule_ProfileRoundTripAndRequiredFields()
+    Public Sub ProfileRoundTripAndRequiredFields()
         Using ui As New UiSession
             Dim aryRead() As String = Nothing
             Dim lstResult As New List(Of Boolean)
@@ -235,7 +235,7 @@ Public Class MainWindowTests
     ' 機能   ： 規則: 接続の中止（接続先のネットワークに接続済み、初回利用日から 14 日超過）
     '-----------------------------------------------------------------------------------------
     <Fact>
-    Public Sub Rule_SessionIsRefusedOnOfficeNetworkAndAfter14Days()
+    Public Sub SessionIsRefusedOnOfficeNetworkAndAfter14Days()
         Using ui As New UiSession
             Dim strFirst As String = Path.Combine(ui.strOffice, "users", "tanaka.txt")
             Dim lstCalls As New List(Of String())
@@ -269,7 +269,7 @@ Public Class MainWindowTests
     ' 機能   ： 規則: 共有フォルダのパスから net use の接続先を求める (GetShare)
     '-----------------------------------------------------------------------------------------
     <Fact>
-    Public Sub Rule_ShareToConnectIsFoundByClimbingTheUncPath()
+    Public Sub ShareToConnectIsFoundByClimbingTheUncPath()
         Using ui As New UiSession
             Dim lstShare As New List(Of Object)
             ui.RunUi(Sub()
